@@ -83,6 +83,12 @@ Public Class mForm
             End If
         End If
     End Sub
+    Private Sub mForm_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' mForm_MouseMove drags the note from this grab point; a press on a flashing note ends the
+        ' flash at Timer1_Tick's next toggle.
+        mousePoint = e.Location
+        If mViewState = sModule.viewState.FLASH Then mFLASHToNORMAL = True
+    End Sub
     Private Sub mForm_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         ' Tests only the left-button bit, so dragging still works while other buttons are also
         ' held.

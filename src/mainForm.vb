@@ -355,6 +355,76 @@ Partial Public Class mainForm
             End Try
         End If
     End Sub
+    ''' <summary>
+    ''' Makes, shows and lists one note a data item. An item with no flashDt takes its first flash
+    ''' time from the <...> prefix through setNextFDT.
+    ''' </summary>
+    Public Sub createmForm(ByVal mFdataList As List(Of mFdata))
+        For Each d As mFdata In mFdataList
+            Dim f As New mForm
+            f.str = d.str
+            f.mColor = CType(d.col, eColor)
+            Dim bmpForm As New mMakingBmpForm
+            bmpForm.Str = getViewString(d.str)
+            bmpForm.Show()
+            f.mBmp = bmpForm.getStringBmp(f.mColor)
+            bmpForm.Dispose()
+            setG(New GetDateTimeString _
+                     (System.Text.RegularExpressions.Regex.Match(d.str, "^<([^>]*)>").Groups(1).Value), f)
+            f.StartPosition = FormStartPosition.Manual
+            f.Location = d.pt
+            f.Size = New Size(f.mBmp.Width, f.mBmp.Height \ 2)
+            f.mFirstSize = f.Size
+            If String.IsNullOrEmpty(d.flashDt) Then
+                setNextFDT(f)
+            ElseIf d.flashDt <> Date.MaxValue.ToString Then
+                f.mFlashDT = Date.Parse(d.flashDt)
+            End If
+            f.mAutoActionDT = Date.Now.AddMinutes(actionTimerMin(f.mAutoActionInterval)). _
+                    AddSeconds(rnd.Next(0, 120))
+            f.Show()
+            mFormList.Add(f)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Sets mFlashDT to the first moment after now that fits the note's date parts, a part not
+    ''' given repeating; no time means 0:00 and no minutes minute 0. Returns False when the parts
+    ''' name no time or no such moment is left.
+    ''' </summary>
+    Public Function setNextFDT(ByVal f As mForm) As Boolean
+        If f.mFYear & f.mFMonth & f.mFDay & f.mFHour & f.mFMin & f.mFWeekDay = "" Then
+            Return False
+        End If
+        Dim hours As New List(Of Integer)
+        If f.mFHour IsNot Nothing Then
+            hours.Add(CInt(f.mFHour))
+        ElseIf f.mFMin IsNot Nothing Then
+            hours.AddRange(Enumerable.Range(0, 24))
+        Else
+            hours.Add(0)
+        End If
+        Dim minute As Integer = If(f.mFMin Is Nothing, 0, CInt(f.mFMin))
+        Dim day As Date = Date.Today
+        If f.mFYear IsNot Nothing AndAlso CInt(f.mFYear) > day.Year Then
+            day = New Date(CInt(f.mFYear), 1, 1)
+        End If
+        ' Nine years of days hold every date once, the 29th of February too.
+        For i As Integer = 0 To 366 * 9
+            If (f.mFYear Is Nothing OrElse CInt(f.mFYear) = day.Year) AndAlso _
+               (f.mFMonth Is Nothing OrElse CInt(f.mFMonth) = day.Month) AndAlso _
+               (f.mFDay Is Nothing OrElse CInt(f.mFDay) = day.Day) AndAlso _
+               (f.mFWeekDay Is Nothing OrElse CInt(f.mFWeekDay) = day.DayOfWeek) Then
+                For Each h As Integer In hours
+                    If day.AddHours(h).AddMinutes(minute) > Date.Now Then
+                        f.mFlashDT = day.AddHours(h).AddMinutes(minute)
+                        Return True
+                    End If
+                Next
+            End If
+            day = day.AddDays(1)
+        Next
+        Return False
+    End Function
     'メインフォームの最小化を非表示に（タスクトレイに格納）
     Private Sub mainForm_Resize _
                 (ByVal sender As Object, _
@@ -568,5 +638,11 @@ Partial Public Class mFdata
     ''' col and flashDt are written.
     ''' </summary>
     Public Sub New()
+    End Sub
+    Public Sub New(ByVal str As String, ByVal pt As Point, ByVal col As Integer, ByVal flashDt As String)
+        Me.str = str
+        Me.pt = pt
+        Me.col = col
+        Me.flashDt = flashDt
     End Sub
 End Class
