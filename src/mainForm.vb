@@ -80,6 +80,115 @@ Partial Public Class mainForm
     Dim MMCntLim As Integer
     Public deskTopRect As Rectangle
     Public Const deskTopMargin As Integer = 15
+
+    Public Sub New()
+        InitializeComponent()
+        AddHandler Paint, AddressOf mainForm_Paint
+        AddHandler MouseMove, AddressOf mainForm_MouseMove
+        AddHandler MouseDown, AddressOf mainForm_MouseDown
+        AddHandler MouseUp, AddressOf mainForm_MouseUp
+        AddHandler MouseLeave, AddressOf mainForm_MouseLeave
+        AddHandler Resize, AddressOf mainForm_Resize
+        AddHandler FormClosing, AddressOf mainForm_FormClosing
+    End Sub
+
+    Private Sub mainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        mFormList = New List(Of mForm)
+        rnd = New Random
+        HM = New Integer(3) {}
+        WatRect = New Drawing.Rectangle(3) {}
+        CLMargin = 2
+        CTMargin = 1
+        CBtMargin = 1
+        MMCntLim = 5
+        xmlFileName = Path.Combine(System.Windows.Forms.Application.UserAppDataPath, "Dmemo.xml")
+        deskTopRect = Screen.PrimaryScreen.WorkingArea
+        nvForm = New Form
+        selColor = eColor.RED
+        ' Each button image holds its OFF frame on the left half and its ON frame on the right.
+        Dim w As Integer = My.Resources.bar_Move.Width \ 2
+        BtMoveRect = New Drawing.Rectangle(CBtMargin, CBtMargin, w, My.Resources.bar_Move.Height)
+        BtMoveSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtMoveRect.Height)
+        BtMoveSrcRectON = New Drawing.Rectangle(w, 0, w, BtMoveRect.Height)
+        w = My.Resources.bar_Min.Width \ 2
+        BtMinRect = New Drawing.Rectangle(BtMoveRect.Right + CBtMargin, CBtMargin, w, My.Resources.bar_Min.Height)
+        BtMinSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtMinRect.Height)
+        BtMinSrcRectON = New Drawing.Rectangle(w, 0, w, BtMinRect.Height)
+        w = My.Resources.bar_Close.Width \ 2
+        BtCloseRect = New Drawing.Rectangle(BtMinRect.Right + CBtMargin, CBtMargin, w, My.Resources.bar_Close.Height)
+        BtCloseSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtCloseRect.Height)
+        BtCloseSrcRectON = New Drawing.Rectangle(w, 0, w, BtCloseRect.Height)
+        w = My.Resources.bt_write.Width \ 2
+        BtWriteRect = New Drawing.Rectangle(CLMargin, BtMoveRect.Bottom + CTMargin, w, My.Resources.bt_write.Height)
+        BtWriteSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtWriteRect.Height)
+        BtWriteSrcRectON = New Drawing.Rectangle(w, 0, w, BtWriteRect.Height)
+        BtSelectorRect = New Drawing.Rectangle(BtWriteRect.Right + CLMargin, BtWriteRect.Y, _
+                                               My.Resources.selcolor.Width, My.Resources.selcolor.Height)
+        w = My.Resources.bt_cancel.Width \ 2
+        BtCancelRect = New Drawing.Rectangle(BtSelectorRect.Right + CLMargin, BtWriteRect.Y, w, My.Resources.bt_cancel.Height)
+        BtCancelSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtCancelRect.Height)
+        BtCancelSecRectON = New Drawing.Rectangle(w, 0, w, BtCancelRect.Height)
+        ' The colon is cut from the digit strip behind digit 9 and stands between hours and minutes.
+        ColonSrcRect = New Drawing.Rectangle(blBmpBNum * 10, 0, My.Resources.digit.Width - blBmpBNum * 10, 28)
+        Dim x As Integer = BtWriteRect.Right + CLMargin
+        Dim y As Integer = BtWriteRect.Y + (BtWriteRect.Height - 28) \ 2
+        For i As Integer = 0 To 3
+            If i = 2 Then
+                ColonRect = New Drawing.Rectangle(x, y, ColonSrcRect.Width, 28)
+                x += ColonRect.Width
+            End If
+            WatRect(i) = New Drawing.Rectangle(x, y, 19, 28)
+            x += 19
+        Next
+        IsColonView = True
+        mainFormStateWritingOFF()
+        Timer1.Interval = flashInterval
+        Timer1.Start()
+        getInitData()
+    End Sub
+
+    Private Sub mainForm_MouseDown _
+        (ByVal sender As Object, _
+         ByVal e As System.Windows.Forms.MouseEventArgs)
+        mPoint = e.Location
+        If BtWriteRect.Contains(e.Location) Then
+            If IsFormStateWriteON = True Then
+                writeMemo()
+            Else
+                mainFormStateWritingON()
+            End If
+        ElseIf IsBtCancelView = True And BtCancelRect.Contains(e.Location) Then
+            TextBox1.Text = ""
+            dForm = Nothing
+            mainFormStateWritingOFF()
+        ElseIf BtMinRect.Contains(e.Location) Then
+            Me.WindowState = System.Windows.Forms.FormWindowState.Minimized
+        ElseIf BtCloseRect.Contains(e.Location) Then
+            Me.Close()
+        ElseIf IsSelectorView = True And BtSelectorRect.Contains(e.Location) Then
+            ' Four cells a row, numbered from 1 as eColor.
+            selColor = (e.Y - BtSelectorRect.Y) \ blBmpBNum * 4 + (e.X - BtSelectorRect.X) \ blBmpBNum + 1
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes TextBox1 as a note in selColor below the main window, or in dForm's place, removing
+    ''' dForm; then back to the clock state. An empty TextBox1 writes nothing.
+    ''' </summary>
+    Private Sub writeMemo()
+        If TextBox1.Text = "" Then Return
+        Dim d As New mFdata(TextBox1.Text, New Point(Me.Left, Me.Bottom), selColor, Nothing)
+        If dForm IsNot Nothing Then
+            d.pt = dForm.Location
+            delmForm(CType(dForm, mForm))
+        End If
+        createmForm(New List(Of mFdata) From {d})
+        TextBox1.Text = ""
+        dForm = Nothing
+        IsEnableMouseMove = False
+        MMCnt = 0
+        mainFormStateWritingOFF()
+    End Sub
     Private Sub mainForm_Paint _
         (ByVal sender As Object, _
          ByVal e As System.Windows.Forms.PaintEventArgs)
