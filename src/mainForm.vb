@@ -167,7 +167,7 @@ Partial Public Class mainForm
             Me.Close()
         ElseIf IsSelectorView = True And BtSelectorRect.Contains(e.Location) Then
             ' Four cells a row, numbered from 1 as eColor.
-            selColor = (e.Y - BtSelectorRect.Y) \ blBmpBNum * 4 + (e.X - BtSelectorRect.X) \ blBmpBNum + 1
+            selColor = ((e.Y - BtSelectorRect.Y) \ blBmpBNum) * 4 + (e.X - BtSelectorRect.X) \ blBmpBNum + 1
         End If
     End Sub
 
