@@ -105,29 +105,13 @@ Partial Public Class mainForm
         deskTopRect = Screen.PrimaryScreen.WorkingArea
         nvForm = New Form
         selColor = eColor.RED
-        ' Each button image holds its OFF frame on the left half and its ON frame on the right.
-        Dim w As Integer = My.Resources.bar_Move.Width \ 2
-        BtMoveRect = New Drawing.Rectangle(CBtMargin, CBtMargin, w, My.Resources.bar_Move.Height)
-        BtMoveSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtMoveRect.Height)
-        BtMoveSrcRectON = New Drawing.Rectangle(w, 0, w, BtMoveRect.Height)
-        w = My.Resources.bar_Min.Width \ 2
-        BtMinRect = New Drawing.Rectangle(BtMoveRect.Right + CBtMargin, CBtMargin, w, My.Resources.bar_Min.Height)
-        BtMinSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtMinRect.Height)
-        BtMinSrcRectON = New Drawing.Rectangle(w, 0, w, BtMinRect.Height)
-        w = My.Resources.bar_Close.Width \ 2
-        BtCloseRect = New Drawing.Rectangle(BtMinRect.Right + CBtMargin, CBtMargin, w, My.Resources.bar_Close.Height)
-        BtCloseSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtCloseRect.Height)
-        BtCloseSrcRectON = New Drawing.Rectangle(w, 0, w, BtCloseRect.Height)
-        w = My.Resources.bt_write.Width \ 2
-        BtWriteRect = New Drawing.Rectangle(CLMargin, BtMoveRect.Bottom + CTMargin, w, My.Resources.bt_write.Height)
-        BtWriteSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtWriteRect.Height)
-        BtWriteSrcRectON = New Drawing.Rectangle(w, 0, w, BtWriteRect.Height)
+        setButton(My.Resources.bar_Move, CBtMargin, CBtMargin, BtMoveRect, BtMoveSrcRectOFF, BtMoveSrcRectON)
+        setButton(My.Resources.bar_Min, BtMoveRect.Right + CBtMargin, CBtMargin, BtMinRect, BtMinSrcRectOFF, BtMinSrcRectON)
+        setButton(My.Resources.bar_Close, BtMinRect.Right + CBtMargin, CBtMargin, BtCloseRect, BtCloseSrcRectOFF, BtCloseSrcRectON)
+        setButton(My.Resources.bt_write, CLMargin, BtMoveRect.Bottom + CTMargin, BtWriteRect, BtWriteSrcRectOFF, BtWriteSrcRectON)
         BtSelectorRect = New Drawing.Rectangle(BtWriteRect.Right + CLMargin, BtWriteRect.Y, _
                                                My.Resources.selcolor.Width, My.Resources.selcolor.Height)
-        w = My.Resources.bt_cancel.Width \ 2
-        BtCancelRect = New Drawing.Rectangle(BtSelectorRect.Right + CLMargin, BtWriteRect.Y, w, My.Resources.bt_cancel.Height)
-        BtCancelSrcRectOFF = New Drawing.Rectangle(0, 0, w, BtCancelRect.Height)
-        BtCancelSecRectON = New Drawing.Rectangle(w, 0, w, BtCancelRect.Height)
+        setButton(My.Resources.bt_cancel, BtSelectorRect.Right + CLMargin, BtWriteRect.Y, BtCancelRect, BtCancelSrcRectOFF, BtCancelSecRectON)
         ' The colon is cut from the digit strip behind digit 9 and stands between hours and minutes.
         ColonSrcRect = New Drawing.Rectangle(blBmpBNum * 10, 0, My.Resources.digit.Width - blBmpBNum * 10, 28)
         Dim x As Integer = BtWriteRect.Right + CLMargin
@@ -145,6 +129,14 @@ Partial Public Class mainForm
         Timer1.Interval = flashInterval
         Timer1.Start()
         getInitData()
+    End Sub
+
+    ' Each button image holds its OFF frame on the left half and its ON frame on the right.
+    Private Sub setButton(ByVal bmp As Bitmap, ByVal x As Integer, ByVal y As Integer, ByRef rect As Drawing.Rectangle, _
+                          ByRef srcOFF As Drawing.Rectangle, ByRef srcON As Drawing.Rectangle)
+        rect = New Drawing.Rectangle(x, y, bmp.Width \ 2, bmp.Height)
+        srcOFF = New Drawing.Rectangle(0, 0, rect.Width, rect.Height)
+        srcON = New Drawing.Rectangle(rect.Width, 0, rect.Width, rect.Height)
     End Sub
 
     Private Sub mainForm_MouseDown _
@@ -186,7 +178,6 @@ Partial Public Class mainForm
         TextBox1.Text = ""
         dForm = Nothing
         IsEnableMouseMove = False
-        MMCnt = 0
         mainFormStateWritingOFF()
     End Sub
     Private Sub mainForm_Paint _
