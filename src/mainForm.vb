@@ -515,8 +515,9 @@ Partial Public Class mainForm
                (f.mFDay Is Nothing OrElse CInt(f.mFDay) = day.Day) AndAlso _
                (f.mFWeekDay Is Nothing OrElse CInt(f.mFWeekDay) = day.DayOfWeek) Then
                 For Each h As Integer In hours
-                    If day.AddHours(h).AddMinutes(minute) > Date.Now Then
-                        f.mFlashDT = day.AddHours(h).AddMinutes(minute)
+                    Dim t As Date = day.AddHours(h).AddMinutes(minute)
+                    If t > Date.Now Then
+                        f.mFlashDT = t
                         Return True
                     End If
                 Next

@@ -6,6 +6,11 @@ Public Class MainFormTests
         Return Main().mFormList(Main().mFormList.Count - 1)
     End Function
 
+    Private Function MakeNote(ByVal str As String, ByVal pt As Point, ByVal col As Integer, ByVal flashDt As String) As mForm
+        Main().createmForm(New List(Of mFdata) From {New mFdata(str, pt, col, flashDt)})
+        Return NewestNote()
+    End Function
+
     Private Sub Write(ByVal text As String)
         Main().TextBox1.Text = text
         Press(Main(), Centre("BtWriteRect"))
@@ -33,8 +38,7 @@ Public Class MainFormTests
     <Fact>
     Public Sub DoubleClickedNoteIsReplacedByTheRewrittenOne()
         Dim main As mainForm = Helpers.Main()
-        main.createmForm(New List(Of mFdata) From {New mFdata("old", New Point(33, 44), 1, Nothing)})
-        Dim old As mForm = NewestNote()
+        Dim old As mForm = MakeNote("old", New Point(33, 44), 1, Nothing)
         Raise(old, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0))
         Assert.True(main.IsFormStateWriteON)
         Assert.Equal("old", main.TextBox1.Text)
@@ -63,10 +67,7 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub DueNoteFlashesUntilPressedThenWaitsForItsNextTime()
-        Dim main As mainForm = Helpers.Main()
-        main.createmForm(New List(Of mFdata) From
-            {New mFdata("<0:00>due", New Point(0, 0), 2, Now.AddMinutes(-1).ToString)})
-        Dim note As mForm = NewestNote()
+        Dim note As mForm = MakeNote("<0:00>due", New Point(0, 0), 2, Now.AddMinutes(-1).ToString)
         Tick(mainForm.tDlayFlash)
         Assert.Equal(viewState.FLASH, note.mViewState)
         Assert.True(note.mViewFlash)
@@ -79,9 +80,7 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub NoteBitmapHoldsDotsAndTheirInverseFlashFrame()
-        Dim main As mainForm = Helpers.Main()
-        main.createmForm(New List(Of mFdata) From {New mFdata("<9:00>H", New Point(0, 0), 2, Nothing)})
-        Dim note As mForm = NewestNote()
+        Dim note As mForm = MakeNote("<9:00>H", New Point(0, 0), 2, Nothing)
         Dim bmp As Bitmap = note.mBmp
         Dim half As Integer = bmp.Height \ 2
         Assert.Equal(New Size(bmp.Width, half), note.Size)
