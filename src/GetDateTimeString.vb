@@ -47,7 +47,7 @@ Public Class GetDateTimeString
             mResult = mRegEx.Matches(cnvString)
             If mResult.Count > 0 Then
                 ' Bare digits count as minutes only: "5" gives "05", and the hour is left unset.
-                If Val(mResult.Item(0).ToString()) <= 60 Then
+                If Val(mResult.Item(0).ToString()) <= 59 Then
                     mMinutsSting = Format(Val(mResult.Item(0).ToString()), "00")
                 End If
             End If
@@ -130,7 +130,7 @@ Public Class GetDateTimeString
                 Dim mResultDateUnitDay As Match
                 Dim mRegExDateUnitDay As New System.Text.RegularExpressions.Regex("[0-9]{1,2}")
                 mResultDateUnitDay = mRegExDateUnitDay.Match(cnvStr)
-                If (Val(mResultDateUnitDay.Value.ToString) <= 31) Then
+                If (mResultDateUnitDay.Success AndAlso Val(mResultDateUnitDay.Value.ToString) <= 31) Then
                     mDayString = Format(Val(mResultDateUnitDay.Value.ToString), "00")
                 End If
             End If
@@ -145,13 +145,13 @@ Public Class GetDateTimeString
         ''漢字チェック
 
         Dim mWeekStr1 As String
-        ' "t" has no one-letter case because Tuesday and Thursday share it; such input falls
-        ' through to the two-letter check.
+        ' "s" and "t" have no one-letter case because Sunday and Saturday, and Tuesday and
+        ' Thursday, share them; such input falls through to the two-letter check.
         mWeekStr1 = cnvStr.Substring(0, 1).ToLower
 
         Select Case mWeekStr1
                 ''日
-            Case "s", "日"
+            Case "日"
                 ' Sunday is 0 through Saturday 6, the same numbering as .NET DayOfWeek.
                 mWeekDayString = "0"
                 Return
@@ -182,7 +182,7 @@ Public Class GetDateTimeString
         End Select
 
         Dim mWeekStr2 As String
-        mWeekStr2 = cnvStr.Substring(0, 2).ToLower
+        mWeekStr2 = Strings.Left(cnvStr, 2).ToLower
 
         Select Case mWeekStr2
             Case "su"
@@ -209,7 +209,7 @@ Public Class GetDateTimeString
         End Select
 
         Dim mWeekStr As String
-        mWeekStr = cnvStr.Substring(0, 3).ToLower
+        mWeekStr = Strings.Left(cnvStr, 3).ToLower
         Select Case mWeekStr
             Case "sun"
                 mWeekDayString = "0"

@@ -19,6 +19,12 @@ Public Class RulesTests
         Assert.Equal({"3", "07", "00"}, {g.mWeekDayString, g.mHourString, g.mMinutsSting})
         g = New GetDateTimeString("thu 7:00")
         Assert.Equal("4", g.mWeekDayString)
+        g = New GetDateTimeString("Saturday 7:00")
+        Assert.Equal("6", g.mWeekDayString)
+        g = New GetDateTimeString("t 9:00")
+        Assert.Equal({Nothing, "09"}, {g.mWeekDayString, g.mHourString})
+        g = New GetDateTimeString("tx 9:00")
+        Assert.Equal({Nothing, "09"}, {g.mWeekDayString, g.mHourString})
         g = New GetDateTimeString("")
         Assert.Equal({Nothing, Nothing, Nothing}, {g.mDayString, g.mHourString, g.mMinutsSting})
     End Sub
