@@ -73,10 +73,11 @@ Public Class mForm
                 ' matches what is drawn.
                 Dim w As Integer = g.MeasureString(s, sFont, New Drawing.Point(0, 0), smFromat).Width + emargin
                 Dim h As Integer = g.MeasureString(s, sFont, New Drawing.Point(0, 0), smFromat).Height + emargin
+                g.Dispose()
 
                 ' The window only grows to fit the box and never shrinks.
                 If (Me.Width < w Or Me.Height < h) Then
-                    Me.Size = New Size(w, h)
+                    Me.Size = New Size(Math.Max(Me.Width, w), Math.Max(Me.Height, h))
                 End If
 
                 Me.Invalidate()

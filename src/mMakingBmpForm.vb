@@ -115,6 +115,7 @@ Public Class mMakingBmpForm
             End If
         Next
 
+        org.Dispose()
         vMargin = 1
         ' The top half is one margin row plus three rows per kept row, and the bottom half repeats
         ' that size for the flash frame. With 9 kept rows the half is 27 + 1 = 28, for 56 in
@@ -139,6 +140,7 @@ Public Class mMakingBmpForm
             cY += 1
         Next
 
+        stringBmp.Dispose()
         '! ボーダー色下全面をボーダー色に塗る処理（ボーダー色指定）
         Dim borderGrayColor As Color = Color.FromArgb(borderGray, borderGray, borderGray)
         For py = 0 To gStringBmp.Height \ 2 - 1

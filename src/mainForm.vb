@@ -422,19 +422,20 @@ Partial Public Class mainForm
             Dim xmlSerial As _
                 New System.Xml.Serialization.XmlSerializer _
                     (GetType(List(Of mFdata)))
-            ' FileMode.Create replaces any existing file with the new list.
-            Dim xmlfstream As _
-                New FileStream(xmlFileName, FileMode.Create)
-            xmlSerial.Serialize(xmlfstream, mFdataList)
-            xmlfstream.Close()
+            ' The list is serialized in memory first, so a failure leaves the file as it was;
+            ' WriteAllBytes then replaces any existing file with the new list.
+            Dim xmlBuffer As New MemoryStream()
+            xmlSerial.Serialize(xmlBuffer, mFdataList)
+            File.WriteAllBytes(xmlFileName, xmlBuffer.ToArray())
         Catch ex As Exception
             Return False
         End Try
         Return True
     End Function
     ''' <summary>
-    ''' A missing file leaves no notes. Any read, parse or createmForm error is swallowed, so
-    ''' startup goes on with whatever notes were made.
+    ''' A missing file leaves no notes. On any read, parse or createmForm error the file is copied
+    ''' to Dmemo.xml.bak, so the save at exit cannot lose its notes, and startup goes on with
+    ''' whatever notes were made.
     ''' </summary>
     Public Sub getInitData()
         If File.Exists(xmlFileName) = True Then
@@ -443,15 +444,16 @@ Partial Public Class mainForm
                 mFdataList = New List(Of mFdata)
                 Dim xmlSerial As XmlSerializer = _
                            New XmlSerializer(GetType(List(Of mFdata)))
-                Dim xmlfstream As FileStream = _
+                Using xmlfstream As FileStream = _
                     New FileStream(xmlFileName, FileMode.Open)
-                mFdataList = _
-                  CType(xmlSerial.Deserialize(xmlfstream),  _
-                  List(Of mFdata)
-                  )
-                xmlfstream.Close()
+                    mFdataList = _
+                      CType(xmlSerial.Deserialize(xmlfstream),  _
+                      List(Of mFdata)
+                      )
+                End Using
                 createmForm(mFdataList)
             Catch ex As Exception
+                File.Copy(xmlFileName, xmlFileName & ".bak", True)
             End Try
         End If
     End Sub
@@ -696,6 +698,7 @@ Partial Public Class mainForm
         IsBtWriteON = False
         IsBtMoveOn = False
         IsBtMinOn = False
+        IsBtCloseOn = False
         IsBtCancelON = False
     End Sub
 

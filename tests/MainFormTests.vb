@@ -67,7 +67,7 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub DueNoteFlashesUntilPressedThenWaitsForItsNextTime()
-        Dim note As mForm = MakeNote("<0:00>due", New Point(0, 0), 2, Now.AddMinutes(-1).ToString)
+        Dim note As mForm = MakeNote("<0:00>due" & vbCrLf & "now", New Point(0, 0), 2, Now.AddMinutes(-1).ToString)
         Tick(mainForm.tDlayFlash)
         Assert.Equal(viewState.FLASH, note.mViewState)
         Assert.True(note.mViewFlash)
@@ -75,6 +75,13 @@ Public Class MainFormTests
         Tick(mainForm.tDlayFlash)
         Assert.Equal(viewState.NORMAL, note.mViewState)
         Assert.Equal(Date.Today.AddDays(1), note.mFlashDT)
+        ' Hovering on the focused note widens it to fit the next-timer box, keeping its height.
+        Dim height As Integer = note.Height
+        note.Activate()
+        Raise(note, "OnMouseHover", EventArgs.Empty)
+        Assert.True(note.mIsFlashDateView)
+        Assert.True(note.Width > note.mFirstSize.Width)
+        Assert.Equal(height, note.Height)
         delmForm(note)
     End Sub
 
@@ -129,5 +136,13 @@ Public Class MainFormTests
         Next
         Assert.Equal(12, main.mFormList(0).mFlashDT.Month)
         Assert.Equal(Date.MaxValue, main.mFormList(1).mFlashDT)
+        ' An unreadable file is kept aside, and the save at exit still writes the notes on screen.
+        Dim xmlFile As String = IO.Path.Combine(Application.UserAppDataPath, "Dmemo.xml")
+        Dim unreadable As String = IO.File.ReadAllText(xmlFile).Substring(0, 200)
+        IO.File.WriteAllText(xmlFile, unreadable)
+        main.getInitData()
+        Raise(main, "OnFormClosing", New FormClosingEventArgs(CloseReason.UserClosing, False))
+        Assert.Equal(unreadable, IO.File.ReadAllText(xmlFile & ".bak"))
+        Assert.Contains("Xmas", IO.File.ReadAllText(xmlFile))
     End Sub
 End Class
