@@ -14,7 +14,7 @@ Public Class GetDateTimeString
     Public mDayString As String = Nothing
     Public mWeekDayString As String = Nothing
     Public mHourString As String = Nothing
-    Public mMinutsSting As String = Nothing
+    Public mMinutesString As String = Nothing
     Public mIsDateTimeString As Boolean = False
 
 #End Region
@@ -48,16 +48,16 @@ Public Class GetDateTimeString
             If mResult.Count > 0 Then
                 ' Bare digits count as minutes only: "5" gives "05", and the hour is left unset.
                 If Val(mResult.Item(0).ToString()) <= 59 Then
-                    mMinutsSting = Format(Val(mResult.Item(0).ToString()), "00")
+                    mMinutesString = Format(Val(mResult.Item(0).ToString()), "00")
                 End If
             End If
         Else
             Dim mResultHour As MatchCollection
-            Dim mResultMinuts As MatchCollection
+            Dim mResultMinutes As MatchCollection
             Dim mRegExHour As New System.Text.RegularExpressions.Regex("[0-9]{1,2}[:]")
-            Dim mRegExMinuts As New System.Text.RegularExpressions.Regex("[:][0-9]{1,2}")
+            Dim mRegExMinutes As New System.Text.RegularExpressions.Regex("[:][0-9]{1,2}")
             mResultHour = mRegExHour.Matches(cnvString)
-            mResultMinuts = mRegExMinuts.Matches(cnvString)
+            mResultMinutes = mRegExMinutes.Matches(cnvString)
             If mResultHour.Count > 0 Then
                 ' The hour match includes the colon, so length 2 means one digit and length 3
                 ' means two. "9:5" gives hour "09" and minute "05".
@@ -70,13 +70,13 @@ Public Class GetDateTimeString
                 End If
             End If
 
-            If mResultMinuts.Count > 0 Then
-                If mResultMinuts.Item(0).ToString().Length = 2 Then
-                    mMinutsSting = Format(Val(mResultMinuts.Item(0).ToString().Substring(1, 1)), "00")
-                ElseIf mResultMinuts.Item(0).ToString().Length = 3 Then
+            If mResultMinutes.Count > 0 Then
+                If mResultMinutes.Item(0).ToString().Length = 2 Then
+                    mMinutesString = Format(Val(mResultMinutes.Item(0).ToString().Substring(1, 1)), "00")
+                ElseIf mResultMinutes.Item(0).ToString().Length = 3 Then
                     ' Only two-digit minutes are range checked; a single digit is always 0 to 9.
-                    If Val(mResultMinuts.Item(0).ToString().Substring(1, 2)) <= 59 Then
-                        mMinutsSting = Format(Val(mResultMinuts.Item(0).ToString().Substring(1, 2)), "00")
+                    If Val(mResultMinutes.Item(0).ToString().Substring(1, 2)) <= 59 Then
+                        mMinutesString = Format(Val(mResultMinutes.Item(0).ToString().Substring(1, 2)), "00")
                     End If
                 End If
             End If

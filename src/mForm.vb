@@ -32,7 +32,7 @@ Public Class mForm
     Public mFMin As String = Nothing
     Public mFWeekDay As String = Nothing
     Public mFLASHToNORMAL As Boolean = False
-    Public mIsFlashActived As Boolean = False
+    Public mIsFlashActivated As Boolean = False
     Public mIsFlashDateView As Boolean = False
     Public mDateViewCnt As Integer = 0
     Public mFlashDate As String = Nothing
@@ -71,8 +71,8 @@ Public Class mForm
                 Const emargin As Single = 1.0F
                 ' Uses the same string, font and format as the Paint overlay, so the measured box
                 ' matches what is drawn.
-                Dim w As Integer = g.MeasureString(s, sFont, New Drawing.Point(0, 0), smFromat).Width + emargin
-                Dim h As Integer = g.MeasureString(s, sFont, New Drawing.Point(0, 0), smFromat).Height + emargin
+                Dim w As Integer = g.MeasureString(s, sFont, New Drawing.Point(0, 0), smFormat).Width + emargin
+                Dim h As Integer = g.MeasureString(s, sFont, New Drawing.Point(0, 0), smFormat).Height + emargin
                 g.Dispose()
 
                 ' The window only grows to fit the box and never shrinks.
@@ -144,11 +144,11 @@ Public Class mForm
                                                                       New Size(CInt(e.Graphics.MeasureString(s, _
                                                                                                              sFont, _
                                                                                                              New Drawing.Point(0, 0), _
-                                                                                                             smFromat).Width + 1), _
+                                                                                                             smFormat).Width + 1), _
                                                                                CInt(e.Graphics.MeasureString(s, _
                                                                                                              sFont, _
                                                                                                              New Drawing.Point(0, 0), _
-                                                                                                             smFromat).Height + 1))))
+                                                                                                             smFormat).Height + 1))))
                 ' Gray is drawn at (2,2) first and black at (1,1) on top of it, which leaves a
                 ' one-pixel drop shadow.
                 e.Graphics.DrawString(s, sFont, Brushes.Gray, 2, 2)

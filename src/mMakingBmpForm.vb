@@ -10,15 +10,15 @@ Public Class mMakingBmpForm
     Public borderGray As Integer = 40
     Public gLimit As Integer = 150
 #End Region
-    Public sFromat As StringFormat = New StringFormat()
+    Public sFormat As StringFormat = New StringFormat()
 
 #Region "イベントハンドラー"
     Private Sub mMakingBmpForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         ' Sizes the form to the measured text plus one pixel, so DrawToBitmap captures all of the
         ' text and little else.
-        Me.Size = New Size(CInt(e.Graphics.MeasureString(Str, mFont, New Drawing.Point(0, 0), sFromat).Width + 1), _
-                           CInt(e.Graphics.MeasureString(Str, mFont, New Drawing.Point(0, 0), sFromat).Height + 1))
-        e.Graphics.DrawString(Str, mFont, Brushes.Black, 0, 0, sFromat)
+        Me.Size = New Size(CInt(e.Graphics.MeasureString(Str, mFont, New Drawing.Point(0, 0), sFormat).Width + 1), _
+                           CInt(e.Graphics.MeasureString(Str, mFont, New Drawing.Point(0, 0), sFormat).Height + 1))
+        e.Graphics.DrawString(Str, mFont, Brushes.Black, 0, 0, sFormat)
     End Sub
 #End Region
 

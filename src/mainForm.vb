@@ -14,8 +14,8 @@ Partial Public Class mainForm
     ''' <summary>
     ''' A flashing note toggles its look every 4 ticks of Timer1.
     ''' </summary>
-    Public Const tDlayFlash As Integer = 4
-    Public Const tDlayV As Integer = 2
+    Public Const tDelayFlash As Integer = 4
+    Public Const tDelayV As Integer = 2
     Public tDcnt As Integer
     Dim rnd As Random
 
@@ -45,7 +45,7 @@ Partial Public Class mainForm
     Dim IsBtCancelON As Boolean
     Dim BtCancelRect As Drawing.Rectangle
     Dim BtCancelSrcRectOFF As Drawing.Rectangle
-    Dim BtCancelSecRectON As Drawing.Rectangle
+    Dim BtCancelSrcRectON As Drawing.Rectangle
     Dim IsBtCancelView As Boolean
     'IsBtCancelViewはBtCancelボタンの表示のみに用いられる
     'BtMoveボタン関連変数
@@ -111,7 +111,7 @@ Partial Public Class mainForm
         setButton(My.Resources.bt_write, CLMargin, BtMoveRect.Bottom + CTMargin, BtWriteRect, BtWriteSrcRectOFF, BtWriteSrcRectON)
         BtSelectorRect = New Drawing.Rectangle(BtWriteRect.Right + CLMargin, BtWriteRect.Y, _
                                                My.Resources.selcolor.Width, My.Resources.selcolor.Height)
-        setButton(My.Resources.bt_cancel, BtSelectorRect.Right + CLMargin, BtWriteRect.Y, BtCancelRect, BtCancelSrcRectOFF, BtCancelSecRectON)
+        setButton(My.Resources.bt_cancel, BtSelectorRect.Right + CLMargin, BtWriteRect.Y, BtCancelRect, BtCancelSrcRectOFF, BtCancelSrcRectON)
         ' The colon is cut from the digit strip behind digit 9 and stands between hours and minutes.
         ColonSrcRect = New Drawing.Rectangle(blBmpBNum * 10, 0, My.Resources.digit.Width - blBmpBNum * 10, 28)
         Dim x As Integer = BtWriteRect.Right + CLMargin
@@ -264,7 +264,7 @@ Partial Public Class mainForm
                 e.Graphics.DrawImage _
                         (My.Resources.bt_cancel, _
                          BtCancelRect, _
-                         BtCancelSecRectON, _
+                         BtCancelSrcRectON, _
                          Drawing.GraphicsUnit.Pixel)
             Else
                 e.Graphics.DrawImage _
@@ -583,11 +583,11 @@ Partial Public Class mainForm
             ' for this tick.
             If Date.Now > frmx.mFlashDT Then
                 frmx.mViewState = viewState.FLASH
-                ' Activate only once per flash; mIsFlashActived is cleared again when the note
+                ' Activate only once per flash; mIsFlashActivated is cleared again when the note
                 ' leaves FLASH.
-                If frmx.mIsFlashActived = False Then
+                If frmx.mIsFlashActivated = False Then
                     frmx.Activate()
-                    frmx.mIsFlashActived = True
+                    frmx.mIsFlashActivated = True
                 End If
             End If
             ' The size is restored on the 31st tick, when mDateViewCnt first exceeds
@@ -614,7 +614,7 @@ Partial Public Class mainForm
                     frmx.mHSIntCnt = 0
                     frmx.mtFlashCnt += 1
                     If frmx.mtFlashCnt >= _
-                        tDlayFlash Then
+                        tDelayFlash Then
                         frmx.mtFlashCnt = 0
                         frmx.mViewFlash = Not frmx.mViewFlash
                         If frmx.mFLASHToNORMAL = True Then
@@ -624,7 +624,7 @@ Partial Public Class mainForm
 
                                 frmx.mFLASHToNORMAL = False
                                 frmx.mViewState = viewState.NORMAL
-                                frmx.mIsFlashActived = False
+                                frmx.mIsFlashActivated = False
                                 ' If setNextFDT returns False, MaxValue means the note never
                                 ' flashes again.
                                 If setNextFDT(frmx) = True Then

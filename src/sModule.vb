@@ -3,7 +3,7 @@ Imports System.Text.RegularExpressions
 Public Module sModule
     Public sSize As Integer = 9
     Public sFont As New Font("ＭＳ　ゴシック", sSize, FontStyle.Regular)
-    Public smFromat As New StringFormat
+    Public smFormat As New StringFormat
 
     '----------------------------------------------------------------------
     '       メモフォームを一覧表:mFormListから削除する
@@ -32,7 +32,7 @@ Public Module sModule
         mF.mFMonth = g.mMonthString
         mF.mFDay = g.mDayString
         mF.mFHour = g.mHourString
-        mF.mFMin = g.mMinutsSting
+        mF.mFMin = g.mMinutesString
         mF.mFWeekDay = g.mWeekDayString
     End Sub
     Public Enum eColor

@@ -68,11 +68,11 @@ Public Class MainFormTests
     <Fact>
     Public Sub DueNoteFlashesUntilPressedThenWaitsForItsNextTime()
         Dim note As mForm = MakeNote("<0:00>due" & vbCrLf & "now", New Point(0, 0), 2, Now.AddMinutes(-1).ToString)
-        Tick(mainForm.tDlayFlash)
+        Tick(mainForm.tDelayFlash)
         Assert.Equal(viewState.FLASH, note.mViewState)
         Assert.True(note.mViewFlash)
         Press(note, New Point(1, 1))
-        Tick(mainForm.tDlayFlash)
+        Tick(mainForm.tDelayFlash)
         Assert.Equal(viewState.NORMAL, note.mViewState)
         Assert.Equal(Date.Today.AddDays(1), note.mFlashDT)
         ' Hovering on the focused note widens it to fit the next-timer box, keeping its height.

@@ -5,18 +5,18 @@ Public Class RulesTests
     <Fact>
     Public Sub PrefixPartsAreParsed()
         Dim g As New GetDateTimeString("9:5")
-        Assert.Equal({"09", "05"}, {g.mHourString, g.mMinutsSting})
+        Assert.Equal({"09", "05"}, {g.mHourString, g.mMinutesString})
         g = New GetDateTimeString("5")
-        Assert.Equal({Nothing, "05"}, {g.mHourString, g.mMinutsSting})
+        Assert.Equal({Nothing, "05"}, {g.mHourString, g.mMinutesString})
         g = New GetDateTimeString((Now.Year + 1) & "/2/3 10:30")
         Assert.Equal({(Now.Year + 1).ToString, "02", "03", "10", "30"},
-                     {g.mYearString, g.mMonthString, g.mDayString, g.mHourString, g.mMinutsSting})
+                     {g.mYearString, g.mMonthString, g.mDayString, g.mHourString, g.mMinutesString})
         g = New GetDateTimeString("2000/12/3")
         Assert.Equal({Nothing, "12", "03"}, {g.mYearString, g.mMonthString, g.mDayString})
         g = New GetDateTimeString("12/40")
         Assert.Equal({Nothing, Nothing}, {g.mMonthString, g.mDayString})
         g = New GetDateTimeString("水　7:00")
-        Assert.Equal({"3", "07", "00"}, {g.mWeekDayString, g.mHourString, g.mMinutsSting})
+        Assert.Equal({"3", "07", "00"}, {g.mWeekDayString, g.mHourString, g.mMinutesString})
         g = New GetDateTimeString("thu 7:00")
         Assert.Equal("4", g.mWeekDayString)
         g = New GetDateTimeString("Saturday 7:00")
@@ -26,7 +26,7 @@ Public Class RulesTests
         g = New GetDateTimeString("tx 9:00")
         Assert.Equal({Nothing, "09"}, {g.mWeekDayString, g.mHourString})
         g = New GetDateTimeString("")
-        Assert.Equal({Nothing, Nothing, Nothing}, {g.mDayString, g.mHourString, g.mMinutsSting})
+        Assert.Equal({Nothing, Nothing, Nothing}, {g.mDayString, g.mHourString, g.mMinutesString})
     End Sub
 
     <Fact>
