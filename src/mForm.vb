@@ -191,22 +191,22 @@ Public Class mForm
         ' Keeps at least 15 pixels of the note inside deskTopRect so it can still be grabbed. With
         ' deskTopRect.Left 0 and width 200, a note whose Right is -50 moves to Left -185, leaving
         ' 15 pixels showing.
-        If Me.Right - 15 < mainForm.deskTopRect.Left Then
-            Me.Left = mainForm.deskTopRect.Left - Me.Width + 15
+        If Me.Right - mainForm.deskTopMargin < mainForm.deskTopRect.Left Then
+            Me.Left = mainForm.deskTopRect.Left - Me.Width + mainForm.deskTopMargin
         End If
 
-        If Me.Bottom - 15 < mainForm.deskTopRect.Top Then
-            Me.Top = mainForm.deskTopRect.Top - Me.Height + 15
+        If Me.Bottom - mainForm.deskTopMargin < mainForm.deskTopRect.Top Then
+            Me.Top = mainForm.deskTopRect.Top - Me.Height + mainForm.deskTopMargin
         End If
 
         ' The right and bottom rules mirror this by putting the note's Left or Top 15 pixels
         ' inside the edge.
-        If Me.Left + 15 > mainForm.deskTopRect.Right Then
-            Me.Left = mainForm.deskTopRect.Right - 15
+        If Me.Left + mainForm.deskTopMargin > mainForm.deskTopRect.Right Then
+            Me.Left = mainForm.deskTopRect.Right - mainForm.deskTopMargin
         End If
 
-        If Me.Top + 15 > mainForm.deskTopRect.Bottom Then
-            Me.Top = mainForm.deskTopRect.Bottom - 15
+        If Me.Top + mainForm.deskTopMargin > mainForm.deskTopRect.Bottom Then
+            Me.Top = mainForm.deskTopRect.Bottom - mainForm.deskTopMargin
         End If
     End Sub
 #End Region
