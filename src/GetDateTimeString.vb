@@ -98,14 +98,14 @@ Public Class GetDateTimeString
             cArr = Split(mResultDateUnitYear.ToString, "/", 3)
             ' Checks are nested, so the month is kept only if the day passes, and the year only if
             ' the month also passes.
-            If (Val(cArr(2).ToString) <= 31) Then
-                mDayString = Format(Val(cArr(2).ToString), "00")
-                If Val(cArr(1).ToString) <= 12 Then
-                    mMonthString = Format(Val(cArr(1).ToString), "00")
+            If (Val(cArr(2)) <= 31) Then
+                mDayString = Format(Val(cArr(2)), "00")
+                If Val(cArr(1)) <= 12 Then
+                    mMonthString = Format(Val(cArr(1)), "00")
                     ' A year before the current year leaves the year part unset, though the day
                     ' and month are kept.
-                    If (Val(cArr(0).ToString) >= Now.Year) Then
-                        mYearString = Format(Val(cArr(0).ToString), "0000")
+                    If (Val(cArr(0)) >= Now.Year) Then
+                        mYearString = Format(Val(cArr(0)), "0000")
                     End If
                 End If
             End If
@@ -120,18 +120,18 @@ Public Class GetDateTimeString
                 cArr2 = Split(mResultDateUnitMonth.ToString, "/", 2)
                 ' "12/3" gives month "12" and day "03"; the month is dropped if the day is over
                 ' 31.
-                If (Val(cArr2(1).ToString) <= 31) Then
-                    mDayString = Format(Val(cArr2(1).ToString), "00")
+                If (Val(cArr2(1)) <= 31) Then
+                    mDayString = Format(Val(cArr2(1)), "00")
                     If (Val(cArr2(0)) <= 12) Then
-                        mMonthString = Format(Val(cArr2(0).ToString), "00")
+                        mMonthString = Format(Val(cArr2(0)), "00")
                     End If
                 End If
             Else  '日のみ
                 Dim mResultDateUnitDay As Match
                 Dim mRegExDateUnitDay As New System.Text.RegularExpressions.Regex("[0-9]{1,2}")
                 mResultDateUnitDay = mRegExDateUnitDay.Match(cnvStr)
-                If (mResultDateUnitDay.Success AndAlso Val(mResultDateUnitDay.Value.ToString) <= 31) Then
-                    mDayString = Format(Val(mResultDateUnitDay.Value.ToString), "00")
+                If (mResultDateUnitDay.Success AndAlso Val(mResultDateUnitDay.Value) <= 31) Then
+                    mDayString = Format(Val(mResultDateUnitDay.Value), "00")
                 End If
             End If
         End If

@@ -35,7 +35,6 @@ Public Class mMakingBmpForm
         Dim py As Integer
         Dim px As Integer
         Dim pr, pg, pb, pl As Integer
-        Dim sr, sg, sb As Integer
         Dim y, x, vMargin, cY As Integer
         Dim isWhite As Boolean
 

@@ -410,7 +410,7 @@ Partial Public Class mainForm
                     (New mFdata _
                      (frmx.str, _
                       New Point(frmx.Left, frmx.Top), _
-                      CInt(frmx.mColor), _
+                      frmx.mColor, _
                       frmx.mFlashDT.ToString))
             Next
             ' FileStream does not create missing folders, so the user data folder is made first.
@@ -441,7 +441,6 @@ Partial Public Class mainForm
         If File.Exists(xmlFileName) = True Then
             Try
                 Dim mFdataList As List(Of mFdata)
-                mFdataList = New List(Of mFdata)
                 Dim xmlSerial As XmlSerializer = _
                            New XmlSerializer(GetType(List(Of mFdata)))
                 Using xmlfstream As FileStream = _
@@ -597,9 +596,7 @@ Partial Public Class mainForm
                 If frmx.mDateViewCnt > _
                         tDateViewCntNum Then
                     frmx.mDateViewCnt = 0
-                    frmx.Size = _
-                        New Size(frmx.mFirstSize.Width, _
-                                 frmx.mFirstSize.Height)
+                    frmx.Size = frmx.mFirstSize
                     frmx.mIsFlashDateView = False
                 End If
             End If
@@ -627,8 +624,7 @@ Partial Public Class mainForm
                                 frmx.mIsFlashActivated = False
                                 ' If setNextFDT returns False, MaxValue means the note never
                                 ' flashes again.
-                                If setNextFDT(frmx) = True Then
-                                Else
+                                If setNextFDT(frmx) = False Then
                                     frmx.mFlashDT = DateTime.MaxValue
                                 End If
                                 ' A next time already in the past would flash again at once, so it
