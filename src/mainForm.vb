@@ -413,7 +413,7 @@ Partial Public Class mainForm
                       frmx.mColor, _
                       frmx.mFlashDT.ToString))
             Next
-            ' FileStream does not create missing folders, so the user data folder is made first.
+            ' File.WriteAllBytes does not create missing folders, so the user data folder is made first.
             If Not Directory.Exists _
                 (System.Windows.Forms.Application.UserAppDataPath) Then
                 Directory.CreateDirectory _
